@@ -46,7 +46,7 @@ namespace I87KCANnet_PAC
             );
 
         [DllImport("I87KCAN_PAC.dll")]
-        public static extern short GetCANMsg(out byte Mode, out int MsgID, out byte RTR,out byte DataLen, out byte Data);
+        public static extern short GetCANMsg(out byte Mode, out int MsgID, out byte RTR,out byte DataLen, [Out] byte[] Data);
     
         /// <summary>
         /// The array is passed by pointer. [In, Out] copies anything the driver writes back into
@@ -65,7 +65,7 @@ namespace I87KCANnet_PAC
         public static extern short SendCmdBufn(byte HintChar, [In, Out] byte[] TempBuf, int CharNum);
 
         [DllImport("I87KCAN_PAC.dll")]
-        public static extern short SendRecCmdStr([In, Out] byte[] CmdStr, out byte RecBuf);
+        public static extern short SendRecCmdStr([In, Out] byte[] CmdStr, [Out] byte[] RecBuf);
 
     }
 }

@@ -18,7 +18,7 @@ public class I87KCANTests
     static string Received()
     {
         var data = new byte[8];
-        var code = I87KCAN.GetCANMsg(out var mode, out var id, out var rtr, out var len, out data[0]);
+        var code = I87KCAN.GetCANMsg(out var mode, out var id, out var rtr, out var len, data);
         return $"{code} {mode} {id:X} {rtr} {Convert.ToHexString(data, 0, len)}";
     }
 
@@ -72,7 +72,7 @@ public class I87KCANTests
     {
         var command = Encoding.ASCII.GetBytes("$01M\0");
         var reply = new byte[8];
-        Assert.Equal(0, I87KCAN.SendRecCmdStr(command, out reply[0]));
+        Assert.Equal(0, I87KCAN.SendRecCmdStr(command, reply));
         Assert.Equal("$01M\0", Encoding.ASCII.GetString(reply, 0, 5));
         Assert.Equal(0, I87KCAN.SendCmdStr((byte)'$', command));
         Assert.Equal(0, I87KCAN.SendCmdBufn((byte)'$', command, 4));
